@@ -64,11 +64,22 @@ Public Module Ui
         Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value, CultureInfo.InvariantCulture)))).ToArray()
     End Function
 
+    ''' <summary>A new form of type T, shown, with its pickers set before its Load and after.</summary>
     Public Function Shown(Of T As {Form, New})(ByVal datefm As Date, ByVal dateto As Date) As T
         Dim frm As New T
+        Dim setDates As Action = Sub()
+                                     CType(frm.Controls.Find("datefm", True)(0), DateTimePicker).Value = datefm
+                                     CType(frm.Controls.Find("dateto", True)(0), DateTimePicker).Value = dateto
+                                 End Sub
+        ' The detail form reports in its Load with the dates it has then; the summary's Load reads the saved ones.
+        setDates()
         frm.Show()
-        CType(frm.Controls.Find("datefm", True)(0), DateTimePicker).Value = datefm
-        CType(frm.Controls.Find("dateto", True)(0), DateTimePicker).Value = dateto
+        setDates()
         Return frm
+    End Function
+
+    ''' <summary>Presses a key on the form as Windows Forms would, before the focused control sees it.</summary>
+    Public Function Press(ByVal frm As Form, ByVal key As Keys) As Boolean
+        Return CBool(Raise(frm, "ProcessCmdKey", Message.Create(frm.Handle, &H100, New IntPtr(key), IntPtr.Zero), key))
     End Function
 End Module

@@ -72,8 +72,7 @@ Public Class SummaryTests
             ' what is seen is that Enter is taken from the entry fields and left to the grid.
             For Each field As Control In {frm.itemcode, frm.projdesc, frm.datefm, frm.DataGridView1}
                 frm.ActiveControl = field
-                Dim enter As Message = Message.Create(field.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero)
-                Assert.Equal(field IsNot frm.DataGridView1, CBool(Raise(frm, "ProcessCmdKey", enter, Keys.Enter)))
+                Assert.Equal(field IsNot frm.DataGridView1, Press(frm, Keys.Enter))
             Next
             frm.cmdExt.PerformClick()
             Assert.True(frm.IsDisposed)
