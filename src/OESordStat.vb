@@ -165,7 +165,8 @@ Public Class OESordStat
 
         ' The outer query totals, per customer, the rows of two unioned sets. The first set gives
         ' each sales order voucher one order with its quantity and net amount. The second set
-        ' gives each invoicing voucher one fulfilled order and adds nothing to quantity or value.
+        ' gives each invoiced sales order one fulfilled order, however many invoices it has, and
+        ' adds nothing to quantity or value.
         mQuery = "select dt.acctcode,y.acctdesc,"
         mQuery = mQuery & "sum(isnull(dt.nooford,0)) as nooford,sum(isnull(dt.noofordexe,0)) as noofordexe,"
         mQuery = mQuery & "sum(isnull(dt.ordqty,0)) as ordqty,"
@@ -198,7 +199,7 @@ Public Class OESordStat
         ' number of lines.
         mQuery = mQuery & "group by b.corrcode,a.vochtype,a.vochno "
         mQuery = mQuery & "union all "
-        mQuery = mQuery & "select b.corrcode as acctcode,a.vochno,0 as nooford,1 as noofordexe,0,0 "
+        mQuery = mQuery & "select b.corrcode as acctcode,b.sordno,0 as nooford,1 as noofordexe,0,0 "
         mQuery = mQuery & "from (((ictran a "
         mQuery = mQuery & "left join glmast b on b.vochtype=a.vochtype and b.vochno=a.vochno) "
         mQuery = mQuery & "left join glaccts c on c.acctcode=b.corrcode) "
@@ -221,18 +222,19 @@ Public Class OESordStat
             ' own glmast row b.
             mQuery = mQuery & "and e.projcode=" & Val(projdesc.SelectedValue) & " "
         End If
-        mQuery = mQuery & "group by b.corrcode,a.vochtype,a.vochno "
+        mQuery = mQuery & "group by b.corrcode,b.sordno "
         mQuery = mQuery & ") dt "
         mQuery = mQuery & "left join glaccts y on y.acctcode=dt.acctcode "
         mQuery = mQuery & "group by dt.acctcode,y.acctdesc "
 
         dtTable = getdataseq(dsnCompType, dsnCompStr, mQuery)
-        ' Errors while totalling are skipped so the grid is still bound.
+        ' Errors while totalling are skipped so the grid is still bound. A sum over no rows is a
+        ' database null, which leaves its box empty.
         On Error Resume Next
-        torders.Text = dtTable.Compute("sum(nooford)", "")
-        tsuccessorders.Text = dtTable.Compute("sum(noofordexe)", "")
-        tordqty.Text = dtTable.Compute("sum(ordqty)", "")
-        tordvalue.Text = dtTable.Compute("sum(ordamnt)", "")
+        torders.Text = dtTable.Compute("sum(nooford)", "").ToString
+        tsuccessorders.Text = dtTable.Compute("sum(noofordexe)", "").ToString
+        tordqty.Text = dtTable.Compute("sum(ordqty)", "").ToString
+        tordvalue.Text = dtTable.Compute("sum(ordamnt)", "").ToString
         On Error GoTo 0
         DataGridView1.DataSource = dtTable.DefaultView
         DataGridView1.SelectionMode = DataGridViewSelectionMode.CellSelect
@@ -319,6 +321,7 @@ Public Class OESordStat
             With ShowHTMLRpt
                 .WebBrowser1.DocumentText = retstr
                 .ShowDialog()
+                .Dispose()
             End With
 
         End If

@@ -122,14 +122,16 @@ Public Class OESordStatDetl
         Cursor = Cursors.Arrow
 
         mQuery = "select b.corrcode as CustomerCode,c.acctdesc as CustomerName,a.vochno as SONumber,a.vochdate as SODate,"
-        mQuery &= "x.vochno as INVNumber,x.vochdate as INVDate,"
+        mQuery &= "x.vochno as INVNumber,x.vochdate as INVDate,x.vochtype as INVType,"
         mQuery &= "sum(isnull(a.qty,0)) as OrderQty,sum(isnull(a.netamnt,0)) as OrderAmount "
         mQuery &= "from (((ictran a "
         mQuery &= "left join glmast b on b.vochtype=a.vochtype and b.vochno=a.vochno) "
         mQuery &= "left join glaccts c on c.acctcode=b.corrcode) "
-        ' An order with no matching invoice of type SLS, STX or SRB keeps its row with a null
+        ' Only the order's lowest-numbered invoice of type SLS, STX or SRB is joined, so an order
+        ' invoiced more than once keeps one row. An order with none keeps its row with a null
         ' INVNumber and INVDate. This is what separates it from a successful order in the totals.
-        mQuery &= "left join glmast x on x.vochtype in('SLS','STX','SRB') and x.sordno=b.vochno) "
+        mQuery &= "left join glmast x on x.vochtype in('SLS','STX','SRB') and x.sordno=b.vochno "
+        mQuery &= "and x.vochno=(select min(y.vochno) from glmast y where y.vochtype in('SLS','STX','SRB') and y.sordno=b.vochno)) "
         ' Order lines with iscancel above zero are left out. A null flag counts as not cancelled.
         mQuery &= "where isnull(a.iscancel,0)<=0 and a.vochtype='SOR' "
         ' Style 112 renders the order date as yyyymmdd text, so the time of day is ignored and
@@ -143,27 +145,28 @@ Public Class OESordStatDetl
             mQuery &= "and b.corrcode='" & acctcode.Text.Replace("'", "''") & "' "
         End If
 
-        mQuery &= "group by b.corrcode,c.acctdesc,a.vochno,a.vochdate,x.vochno,x.vochdate "
+        mQuery &= "group by b.corrcode,c.acctdesc,a.vochno,a.vochdate,x.vochno,x.vochdate,x.vochtype "
         ' This sorts by position in the select list: customer code, customer name, SO number, then
         ' SO date. Reordering the select columns changes the sort.
         mQuery &= "order by 1,2,3,4 "
 
         dtTable = getdataseq(dsnCompType, dsnCompStr, mQuery)
 
-        ' Errors while totalling are skipped, such as a null sum on an empty result. A box whose
-        ' total fails keeps the text it had before.
+        ' Errors while totalling are skipped. A sum over no rows is a database null, which leaves
+        ' its box empty.
         On Error Resume Next
         torders.Text = dtTable.Compute("count(SONumber)", "")
         ' Count of a column skips nulls, so only rows with an invoice number are counted as
         ' successful.
         tsuccessorders.Text = dtTable.Compute("count(INVNumber)", "")
-        tordqty.Text = dtTable.Compute("sum(OrderQty)", "")
-        tordvalue.Text = dtTable.Compute("sum(OrderAmount)", "")
+        tordqty.Text = dtTable.Compute("sum(OrderQty)", "").ToString
+        tordvalue.Text = dtTable.Compute("sum(OrderAmount)", "").ToString
         On Error GoTo 0
 
         DataGridView1.DataSource = dtTable.DefaultView
         DataGridView1.SelectionMode = DataGridViewSelectionMode.CellSelect
         DataGridView1.ReadOnly = True
+        DataGridView1.Columns("INVType").Visible = False
 
         Cursor = Cursors.Default
 
@@ -221,6 +224,7 @@ Public Class OESordStatDetl
             With frm
                 .WebBrowser1.DocumentText = HtmlStr
                 .ShowDialog()
+                .Dispose()
             End With
         End If
 
@@ -391,9 +395,9 @@ Public Class OESordStatDetl
         Dim vochno As String
         Dim vochtype As String
 
-        ' A row index of -1 is the header row and is ignored. A double-click on the row header
-        ' gives column index -1, and the error that follows is skipped by On Error Resume Next.
-        If DataGridView1.RowCount > 0 And e.RowIndex >= 0 Then
+        ' A row index of -1 is the header row and a column index of -1 the row header; both are
+        ' ignored.
+        If DataGridView1.RowCount > 0 And e.RowIndex >= 0 And e.ColumnIndex >= 0 Then
 
             On Error Resume Next
 
@@ -409,14 +413,14 @@ Public Class OESordStatDetl
                         ADLink.ShowSourceDoc(sBranCode, vochtype, vochno)
                     End If
 
-                ' An invoice number is always opened as type SLS, whatever invoice type matched it
-                ' in the query.
+                ' An invoice number is opened as the type of the invoice that matched it in the
+                ' query.
                 ElseIf .Columns(e.ColumnIndex).Name.ToUpper = "INVNUMBER" Then
                     If IsDBNull(.Rows(e.RowIndex).Cells("invnumber").Value) Then
                         Exit Sub
                     End If
                     If Len(Trim(.Rows(e.RowIndex).Cells("invnumber").Value)) > 0 Then
-                        vochtype = "SLS"
+                        vochtype = .Rows(e.RowIndex).Cells("invtype").Value
                         vochno = .Rows(e.RowIndex).Cells("invnumber").Value
                         ADLink.ShowSourceDoc(sBranCode, vochtype, vochno)
                     End If

@@ -22,6 +22,7 @@ Public Class DrillDownTests
     <Fact>
     Public Sub DetailShowTakesNewDatesAndParty()
         Using frm As OESordStatDetl = Shown(Of OESordStatDetl)(march1, march31)
+            ' S001 has two invoices, V001 and V003, and one row with the first.
             Assert.Equal({"1|" & s001, "2|" & s002, "3|" & s003}, Rows(frm.DataGridView1))
             frm.datefm.Value = #3/10/2026#
             frm.acctcode.Text = "C002"

@@ -59,9 +59,9 @@ Public Module Ui
         Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(target, args)
     End Function
 
-    ''' <summary>The grid's rows as text, cells joined by "|".</summary>
+    ''' <summary>The grid's rows as text, visible cells joined by "|".</summary>
     Public Function Rows(ByVal grid As DataGridView) As String()
-        Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value, CultureInfo.InvariantCulture)))).ToArray()
+        Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Where(Function(c) c.Visible).Select(Function(c) Convert.ToString(c.Value, CultureInfo.InvariantCulture)))).ToArray()
     End Function
 
     ''' <summary>A new form of type T, shown, with its pickers set before its Load and after.</summary>

@@ -32,7 +32,8 @@ Public Class SummaryTests
         Using frm As OESordStat = Shown(Of OESordStat)(march1, march31)
             frm.cmdShowReport.PerformClick()
             Assert.Equal("S.No.", frm.DataGridView1.Columns(0).HeaderText)
-            ' S004 is cancelled; V002, dated April, fulfils S003 of March.
+            ' S004 is cancelled; V002, dated April, fulfils S003 of March; S001, with two invoices,
+            ' counts once.
             Assert.Equal({"1|C001|Alpha Traders|2|1|17|370.5", "2|C002|Beta Stores|1|1|4|200"}, Rows(frm.DataGridView1))
             Assert.Equal({"3", "2", "21", "570.5"}, {frm.torders.Text, frm.tsuccessorders.Text, frm.tordqty.Text, frm.tordvalue.Text})
             Assert.True(frm.cmdPrvw.Enabled)
@@ -52,7 +53,7 @@ Public Class SummaryTests
             frm.dateto.Value = march31
             frm.itemcode.Text = "I02"
             frm.cmdShowReport.PerformClick()
-            Assert.Equal({"1|C001|Alpha Traders|1|0|5|250", "2|C002|Beta Stores|1|1|4|200"}, Rows(frm.DataGridView1))
+            Assert.Equal({"1|C001|Alpha Traders|1|1|5|250", "2|C002|Beta Stores|1|1|4|200"}, Rows(frm.DataGridView1))
 
             frm.itemcode.Text = ""
             frm.acctcode.Text = "C002"

@@ -10,7 +10,8 @@ insert into glmast (vochtype, vochno, vochdate, corrcode, projcode, sordno, isca
 ('SOR', 'S004', '2026-03-20', 'C002', 1, null, 1),
 ('SOR', 'S005', '2026-04-05', 'C001', 1, null, 0),
 ('SLS', 'V001', '2026-03-12', 'C001', 1, 'S001', 0),
-('STX', 'V002', '2026-04-02', 'C002', 1, 'S003', 0);
+('STX', 'V002', '2026-04-02', 'C002', 1, 'S003', 0),
+('SLS', 'V003', '2026-03-20', 'C001', 1, 'S001', 0);
 
 insert into ictran (vochtype, vochno, vochdate, itemcode, qty, netamnt, iscancel) values
 ('SOR', 'S001', '2026-03-02', 'I01', 10, 100, 0),
@@ -20,4 +21,5 @@ insert into ictran (vochtype, vochno, vochdate, itemcode, qty, netamnt, iscancel
 ('SOR', 'S004', '2026-03-20', 'I01', 7, 70, 1),
 ('SOR', 'S005', '2026-04-05', 'I01', 1, 10, 0),
 ('SLS', 'V001', '2026-03-12', 'I01', 10, 100, 0),
-('STX', 'V002', '2026-04-02', 'I02', 4, 200, 0);
+('STX', 'V002', '2026-04-02', 'I02', 4, 200, 0),
+('SLS', 'V003', '2026-03-20', 'I02', 5, 250, 0);
