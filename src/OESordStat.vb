@@ -55,7 +55,7 @@ Public Class OESordStat
     ''' example, a 1920x1040 working area and a 938x547 form give Left 491 and Top 246, because CInt
     ''' rounds 246.5 to the even 246.
     ''' </summary>
-    Private Sub GLChrtCtrl_Resize(ByVal sender As Object, _
+    Private Sub OESordStat_Resize(ByVal sender As Object, _
                            ByVal e As System.EventArgs) Handles Me.Resize
 
         Dim screenBounds As Rectangle = Screen.FromControl(Me).WorkingArea
@@ -64,7 +64,7 @@ Public Class OESordStat
 
     End Sub
 
-    Private Sub GLTranlist_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub OESordStat_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' The guard makes the set-up below run only once, even if Load is raised again.
         If ActiInit > 0 Then Exit Sub
         ActiInit = 1
@@ -110,7 +110,7 @@ Public Class OESordStat
 
     End Sub
 
-    Private Sub h_itemcdfm_Click(sender As System.Object, e As System.EventArgs) Handles h_itemcode.Click
+    Private Sub h_itemcode_Click(sender As System.Object, e As System.EventArgs) Handles h_itemcode.Click
 
         itemcode.Text = HelpShow("itemcode", Me.Name, itemcode.Text, "itemcode")
         itemcode.Focus()
@@ -122,7 +122,7 @@ Public Class OESordStat
         acctcode.Focus()
     End Sub
 
-    Private Sub itemcdfm_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles itemcode.KeyDown
+    Private Sub itemcode_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles itemcode.KeyDown
 
         Select Case e.KeyCode
             Case Keys.F2
@@ -133,7 +133,7 @@ Public Class OESordStat
     End Sub
 
 
-    Private Sub acctcdto_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles acctcode.KeyDown
+    Private Sub acctcode_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles acctcode.KeyDown
 
         Select Case e.KeyCode
 
@@ -444,7 +444,7 @@ Public Class OESordStat
 
     End Function
 
-    Private Sub GLTranlist_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub OESordStat_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub cmdClose_Click(sender As System.Object, e As System.EventArgs) Handles cmdExt.Click

@@ -57,7 +57,7 @@ Public Class OESordStatDetl
 
     End Function
 
-    Private Sub GLChrtCtrl_Resize(sender As Object, e As EventArgs) Handles Me.Resize
+    Private Sub OESordStatDetl_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         ' The form is re-centred on the working area of its current screen after every resize. For
         ' example, with a 1040-pixel-high area and a 547-pixel form, Top = CInt(520 - 273.5) =
         ' 246.
@@ -69,7 +69,7 @@ Public Class OESordStatDetl
 #End Region
 
 #Region " Form Load Activity "
-    Private Sub GLTranlist_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub OESordStatDetl_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Load can fire more than once, but the caption is set and the first report is run only
         ' once. That first run uses the pickers' default dates and no party filter.
         If ActiInit > 0 Then
@@ -87,7 +87,7 @@ Public Class OESordStatDetl
         acctcode.Text = HelpShow("OECUSTCODE", Me.Name, acctcode.Text, "acctcode")
         acctcode.Focus()
     End Sub
-    Private Sub acctcdto_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles acctcode.KeyDown
+    Private Sub acctcode_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles acctcode.KeyDown
         If e.KeyCode = Keys.F2 Then
             acctcode.Text = HelpShow("OECUSTCODE", Me.Name, acctcode.Text, "acctcode")
             acctcode.Focus()
@@ -377,7 +377,7 @@ Public Class OESordStatDetl
 #End Region
 
 #Region " form properties "
-    Private Sub GLTranlist_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+    Private Sub OESordStatDetl_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
         Cursor = Cursors.Default
     End Sub
     Private Sub cmdClose_Click(sender As Object, e As EventArgs) Handles cmdExt.Click
