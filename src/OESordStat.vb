@@ -30,7 +30,7 @@ Public Class OESordStat
         Select Case nkeyCde
 
             Case Keys.Enter
-                Select Case Me.ActiveControl.GetType.Name.Trim.ToString.ToUpper
+                Select Case Me.ActiveControl.GetType.Name.ToUpper
                     Case "TextBox".ToUpper
                         Windows.Forms.SendKeys.Send("{tab}")
                         Return True
@@ -92,8 +92,8 @@ Public Class OESordStat
         On Error GoTo 0
 
         ' Formatting and parsing back drops the time part, so the pickers hold whole dates.
-        datefm.Value = CDate(Format(mdatefm, sDtFormatMMM).ToString)
-        dateto.Value = CDate(Format(mdateto, sDtFormatMMM).ToString)
+        datefm.Value = CDate(Format(mdatefm, sDtFormatMMM))
+        dateto.Value = CDate(Format(mdateto, sDtFormatMMM))
 
         bindprojects()
     End Sub
@@ -148,8 +148,8 @@ Public Class OESordStat
     Private Sub cmdShowReport_Click(sender As System.Object, e As System.EventArgs) Handles cmdShowReport.Click
 
 
-        mdatefm = CDate(Format(datefm.Value, sDtFormatMMM).ToString)
-        mdateto = CDate(Format(dateto.Value, sDtFormatMMM).ToString)
+        mdatefm = CDate(Format(datefm.Value, sDtFormatMMM))
+        mdateto = CDate(Format(dateto.Value, sDtFormatMMM))
 
         ' The chosen range is saved for the next Load. A failed write is ignored and does not stop
         ' the report.
@@ -308,11 +308,7 @@ Public Class OESordStat
         If destout = 1 Or destout = 2 Then
             Me.Cursor = Cursors.Default
 
-            Dim retstr As String
-
-            retstr = ""
-
-            retstr = ConvertToHtmlFile()
+            Dim retstr As String = ConvertToHtmlFile()
 
             Me.Cursor = Cursors.Default
 
@@ -329,7 +325,6 @@ Public Class OESordStat
     End Sub
 
     Private Function ConvertToHtmlFile() As String
-        Dim htmlString As String = ""
         Dim htmlstr As New Text.StringBuilder
         htmlstr.Append("<html xmlns='http://www.w3.org/1999/xhtml'>")
         htmlstr.Append("<head>")
@@ -347,15 +342,11 @@ Public Class OESordStat
         htmlstr.Append("<center><h3>Sales Orders Status</center></h3>")
         htmlstr.Append("<center><h3>For the Period : " & Format(datefm.Value, sDtFormatMMM) & " - " & Format(dateto.Value, sDtFormatMMM) & "</center></h3>")
         htmlstr.Append("<br />")
-        Dim strColHd As String
-        strColHd = ""
         ' Columns are picked by substring search in this comma list, so any column name that
         ' appears within the list is printed.
-        strColHd = "ROWID,ACCTCODE,ACCTDESC,NOOFORD,NOOFORDEXE,ORDQTY,ORDAMNT"
-        Dim strColAmt As String
-        strColAmt = ""
+        Dim strColHd As String = "ROWID,ACCTCODE,ACCTDESC,NOOFORD,NOOFORDEXE,ORDQTY,ORDAMNT"
         ' Columns in this list are right-aligned and shown as numbers.
-        strColAmt = "ROWID,NOOFORD,NOOFORDEXE,ORDQTY,ORDAMNT"
+        Dim strColAmt As String = "ROWID,NOOFORD,NOOFORDEXE,ORDQTY,ORDAMNT"
         htmlstr.Append("<p class='ex1'>")
         htmlstr.Append("<table width='100%' align='center' border='1px' cellpadding='5' cellspacing='0' ")
         htmlstr.Append("style='border: solid 1px blue; font-size: x-small;'>")
@@ -439,8 +430,7 @@ Public Class OESordStat
         htmlstr.Append("</p>")
         htmlstr.Append("</body>")
         htmlstr.Append("</html>")
-        htmlString = htmlstr.ToString
-        Return htmlString
+        Return htmlstr.ToString
 
     End Function
 

@@ -36,7 +36,7 @@ Public Class OESordStatDetl
         Dim KeyCode As Keys = CType(msg.WParam.ToInt32(), Keys)
         Select Case KeyCode
             Case Keys.Enter
-                Select Case Me.ActiveControl.GetType.Name.Trim.ToString.ToUpper
+                Select Case Me.ActiveControl.GetType.Name.ToUpper
                     Case "TextBox".ToUpper
                         SendKeys.Send("{tab}")
                         Return True
@@ -103,8 +103,8 @@ Public Class OESordStatDetl
 
     Private Sub ShowReport()
 
-        mdatefm = Format(datefm.Value, sDtFormatMMM).ToString
-        mdateto = Format(dateto.Value, sDtFormatMMM).ToString
+        mdatefm = Format(datefm.Value, sDtFormatMMM)
+        mdateto = Format(dateto.Value, sDtFormatMMM)
 
         ' The chosen dates are also written to files under the parameters folder. Failures, such
         ' as a missing folder, are skipped and do not stop the report.
@@ -215,9 +215,7 @@ Public Class OESordStatDetl
 
         If destout = 1 Or destout = 2 Then
             Cursor = Cursors.Default
-            Dim HtmlStr As String = ""
-
-            HtmlStr = ConvertToHtmlFile()
+            Dim HtmlStr As String = ConvertToHtmlFile()
 
             Cursor = Cursors.Default
             Dim frm As New ShowHTMLRpt()
@@ -232,7 +230,6 @@ Public Class OESordStatDetl
 
 #Region "Convert to HTML file"
     Private Function ConvertToHtmlFile() As String
-        Dim HtmlStr As String = ""
         Dim builder As New StringBuilder()
         builder.Append("<html xmlns='http://www.w3.org/1999/xhtml'>")
         builder.Append("<head>")
@@ -251,13 +248,10 @@ Public Class OESordStatDetl
         builder.Append("<center><h3>For the Period : " & Format(datefm.Value, sDtFormatMMM) & " - " & Format(dateto.Value, sDtFormatMMM) & "</center></h3>")
 
         builder.Append("<br />")
-        Dim arrColShow As String = ""
-        Dim TextFld As String = ""
-
         ' Columns are matched by substring against this list, so a grid column whose name is part
         ' of any listed name is printed too.
-        arrColShow = "ROWID,CUSTOMERCODE,CUSTOMERNAME,SONUMBER,SODATE,INVNUMBER,INVDATE,ORDERQTY,ORDERAMOUNT"
-        TextFld = "ROWID,ORDERQTY,ORDERAMOUNT"
+        Dim strColHd As String = "ROWID,CUSTOMERCODE,CUSTOMERNAME,SONUMBER,SODATE,INVNUMBER,INVDATE,ORDERQTY,ORDERAMOUNT"
+        Dim strColAmt As String = "ROWID,ORDERQTY,ORDERAMOUNT"
 
         builder.Append("<p class='ex1'>")
         builder.Append("<table width='100%' align='center' border='1px' cellpadding='5' cellspacing='0' ")
@@ -267,7 +261,7 @@ Public Class OESordStatDetl
         builder.Append("<tr align='center' valign='top'>")
         For i As Integer = 0 To DataGridView1.Columns.Count - 1
             'Display Column heading
-            If arrColShow.Contains(DataGridView1.Columns(i).Name.ToUpper) Then
+            If strColHd.Contains(DataGridView1.Columns(i).Name.ToUpper) Then
                 builder.Append("<td align='center' valign='top' style='border: solid 1px blue;'>")
                 builder.Append(DataGridView1.Columns(i).HeaderText)
                 builder.Append("</td>")
@@ -279,7 +273,7 @@ Public Class OESordStatDetl
             builder.Append("<tr align='left' valign='top'>")
             For i As Integer = 0 To DataGridView1.Columns.Count - 1
                 'Display row for those fields only for display
-                If arrColShow.Contains(DataGridView1.Columns(i).Name.ToUpper) Then
+                If strColHd.Contains(DataGridView1.Columns(i).Name.ToUpper) Then
                     'Check if column is date type
                     If DataGridView1.Columns(i).Name.ToUpper.Contains("DATE") Then
                         builder.Append("<td align='center' valign='top' style='border: solid 1px blue;'>")
@@ -295,7 +289,7 @@ Public Class OESordStatDetl
                         builder.Append("</td>")
                     Else
                         'else/if column is number type
-                        If TextFld.Contains(DataGridView1.Columns(i).Name.ToUpper) Then
+                        If strColAmt.Contains(DataGridView1.Columns(i).Name.ToUpper) Then
                             builder.Append("<td align='right' valign='top' style='border: solid 1px blue;'>")
                             If IsDBNull(DataGridView1.Rows(j).Cells(i).Value) Then
                                 builder.Append("&nbsp")
@@ -367,9 +361,7 @@ Public Class OESordStatDetl
         builder.Append("</p>")
         builder.Append("</body>")
         builder.Append("</html>")
-        HtmlStr = builder.ToString()
-
-        Return HtmlStr
+        Return builder.ToString()
     End Function
 
 #End Region
